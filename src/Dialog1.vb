@@ -78,7 +78,6 @@ Public Class Dialog1
         sp.ReadBufferSize = 4096
         sp.RtsEnable = False
         sp.DtrEnable = False
-        sp.DiscardNull = False
 
         sp.Handshake = IO.Ports.Handshake.None
 
