@@ -204,8 +204,8 @@ Public Class Dialog1
                 If connected Then
                     btnBack.Enabled = False
                     btnBack.Visible = False
-                    btnNext.Enabled = False
-                    btnNext.Visible = False
+                    btnNext.Enabled = True
+                    btnNext.Visible = True
                     btnCancel.Enabled = True
                     btnCancel.Visible = True
                     lblContinue.Text = "Click Finish to end."
@@ -362,12 +362,17 @@ Public Class Dialog1
         If sp.IsOpen Then sp.Close()
 
 
-        sp.PortName = cboPort.SelectedItem
+        ' With no port selected, or a port that is gone or in use, the check fails like a silent device.
+        Try
+            sp.PortName = cboPort.SelectedItem
 
 
-        sp.BaudRate = BaudRate
+            sp.BaudRate = BaudRate
 
-        sp.Open()
+            sp.Open()
+        Catch ex As Exception
+            Return False
+        End Try
         ProgressBar1.Value = 0
         ProgressBar1.Visible = True
         lblTestPort.Visible = True

@@ -79,8 +79,9 @@ Public Class WizardTests
 
     <Fact>
     Public Sub DeviceAtNoTriedRateGivesFailureAndBackReturnsToTheChoice()
+        Dim wizard As Global.WireWiz.Dialog1
         Using New DeviceStandIn("C 5")
-            Dim wizard = Check("9600")
+            wizard = Check("9600")
             Assert.Equal("Communication Failure", wizard.lblTitle.Text)
             Assert.False(wizard.btnNext.Visible)
             wizard.btnBack.PerformClick()
@@ -88,6 +89,9 @@ Public Class WizardTests
             Assert.True(wizard.gbOptions.Visible)
             Assert.True(wizard.btnNext.Enabled)
         End Using
+        ' The chosen port is gone now, so it can't be opened: that fails the same way.
+        wizard.btnNext.PerformClick()
+        Assert.Equal("Communication Failure", wizard.lblTitle.Text)
     End Sub
 
     <Fact>
