@@ -380,7 +380,7 @@ Public Class Dialog1
         lblDescription.Text = "Checking communication at " & BaudRate.ToString & " Baud."
         ProgressBar1.Value = 25
         sp.Write("+++")
-        rs = get_sp_response(3000, "OK" & Chr(&HD)).Trim
+        rs = get_sp_response(3000, "OK" & vbCr).Trim
         If rs.Contains("OK") Then
 
         Else
@@ -391,9 +391,9 @@ Public Class Dialog1
         If connect Then
             ' get the channel
             sp.Write("ATCH" & vbCrLf)
-            rs = get_sp_response(1000, Chr(&HD))
+            rs = get_sp_response(1000, vbCr)
             PrintHex(rs)
-            If rs.Contains(Chr(&HD)) Then
+            If rs.Contains(vbCr) Then
                 ' ChanHex keeps the raw hex reply, which item2idx later reads for the display and
                 ' the channel list.
                 ChanHex = rs.Trim
@@ -405,7 +405,7 @@ Public Class Dialog1
         ProgressBar1.Value = 75
         If connect Then
             sp.Write("ATCN" & vbCrLf)
-            rs = get_sp_response(1000, "OK" & Chr(&HD)).Trim
+            rs = get_sp_response(1000, "OK" & vbCr).Trim
             If rs.Contains("OK") Then
                 connect = True
             Else
@@ -495,7 +495,7 @@ Public Class Dialog1
 
         rs = ""
         sp.Write("+++")
-        rs = get_sp_response(3000, "OK" & Chr(&HD)).Trim
+        rs = get_sp_response(3000, "OK" & vbCr).Trim
         If rs.Contains("OK") Then
 
         Else
@@ -506,8 +506,8 @@ Public Class Dialog1
             ProgressBar1.Value = 40
             ' By this step cboPort holds channels, so its index is mapped back to the device code.
             ' Channel 1 at index 0 goes out as "ATCH C".
-            sp.Write("ATCH " & idx2item(cboPort.SelectedIndex) & Chr(&HD))
-            rs = get_sp_response(2000, "OK" & Chr(&HD)).Trim
+            sp.Write("ATCH " & idx2item(cboPort.SelectedIndex) & vbCr)
+            rs = get_sp_response(2000, "OK" & vbCr).Trim
             If Not rs.Contains("OK") Then
                 connect = False
             End If
@@ -517,8 +517,8 @@ Public Class Dialog1
             ProgressBar1.Value = 60
             ' The device is sent the list position, not the rate. 9600 at index 3 goes out as
             ' "ATBD 3", so reordering the cboBaud items changes what is sent.
-            sp.Write("ATBD " & cboBaud.SelectedIndex.ToString & Chr(&HD))
-            rs = get_sp_response(2000, "OK" & Chr(&HD)).Trim
+            sp.Write("ATBD " & cboBaud.SelectedIndex.ToString & vbCr)
+            rs = get_sp_response(2000, "OK" & vbCr).Trim
             If Not rs.Contains("OK") Then
                 connect = False
             End If
@@ -526,8 +526,8 @@ Public Class Dialog1
 
         If connect Then
             ProgressBar1.Value = 80
-            sp.Write("ATWR" & Chr(&HD))
-            rs = get_sp_response(2000, "OK" & Chr(&HD)).Trim
+            sp.Write("ATWR" & vbCr)
+            rs = get_sp_response(2000, "OK" & vbCr).Trim
             If Not rs.Contains("OK") Then
                 connect = False
             End If
@@ -535,8 +535,8 @@ Public Class Dialog1
 
         If connect Then
             ProgressBar1.Value = 100
-            sp.Write("ATCN" & Chr(&HD))
-            rs = get_sp_response(2000, "OK" & Chr(&HD)).Trim
+            sp.Write("ATCN" & vbCr)
+            rs = get_sp_response(2000, "OK" & vbCr).Trim
             If Not rs.Contains("OK") Then
                 connect = False
             Else
