@@ -158,7 +158,7 @@ Public Class Dialog1
                     ' The channel is shown one-based, so a reply of "C" shows as Channel 1.
                     ChanDec = item2idx(ChanHex) + 1
                     lblTitle.Text = "Communication established"
-                    lblDescription.Text = "Device communication is established successfully" & vbCrLf & vbCrLf & "Current Device settings:  " & vbCrLf & vbCrLf & sp.PortName.ToString & ",  Channel " & ChanDec.ToString & ",  " & sp.BaudRate.ToString & " Baud"
+                    lblDescription.Text = "Device communication is established successfully" & vbCrLf & vbCrLf & "Current Device settings:  " & vbCrLf & vbCrLf & sp.PortName & ",  Channel " & ChanDec.ToString & ",  " & sp.BaudRate.ToString & " Baud"
                 Else
                     btnNext.Enabled = False
                     btnNext.Visible = False
@@ -486,8 +486,6 @@ Public Class Dialog1
     Private Function SendSettings() As Boolean
 
         Dim rs As String
-        Dim status As Boolean
-        status = False
         ProgressBar1.Value = 0
         ProgressBar1.Visible = True
         Dim connect As Boolean
@@ -546,8 +544,7 @@ Public Class Dialog1
         End If
 
         ProgressBar1.Visible = False
-        status = connect
-        Return status
+        Return connect
 
     End Function
 
